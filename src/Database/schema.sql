@@ -1,0 +1,30 @@
+-- Tables of LORVAVEX.MINETRA.CoreFoundation (PostgreSQL). One section an area of the library.
+
+-- Area 1: ABCP login lockout
+CREATE TABLE LOCKTABLE (
+    MAC VARCHAR(100) PRIMARY KEY,
+    Info_Equipo VARCHAR(500),
+    LoginRetries INTEGER NOT NULL DEFAULT 0
+);
+
+-- Area 2: Estuder audit log, client configuration, module variables, option types
+
+
+-- Area 3: ABCP messages, flags, permissions
+
+
+-- Area 4: Estuder menus
+
+
+-- Area 5: local licence, product version
+
+
+-- Area 6: eBook books and file attachments
+
+
+-- Area 7: eBook field attachments
+
+
+-- Area 8: eBook internal books
+
+
