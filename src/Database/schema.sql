@@ -23,7 +23,19 @@ CREATE TABLE LOCKTABLE (
 
 
 -- Area 7: eBook field attachments
-
+CREATE TABLE FILEFIELDATTACH (
+    Id SERIAL PRIMARY KEY,
+    BookId INTEGER,
+    SectionType VARCHAR(10),
+    RowId INTEGER,
+    FieldName VARCHAR(100),
+    ContentType VARCHAR(50),
+    FileData BYTEA,
+    FileName VARCHAR(260),
+    FileSize INTEGER,
+    UploadDate TIMESTAMP,
+    UserInitials VARCHAR(20)
+);
 
 -- Area 8: eBook internal books
 
