@@ -6,6 +6,8 @@ Namespace LORVAVEX.PROCNASA
         ''' <summary>The system configuration; Nothing until the host program sets it.</summary>
         Public CONFIG As CLS_SystemConfig
         Public LoadFromDbMinetra As Boolean
+        ''' <summary>The connection to the DbMinetra database, read when LoadFromDbMinetra is set.</summary>
+        Public DbMinetraConnectionString As String
     End Module
 
     Public Class CLS_SystemConfig

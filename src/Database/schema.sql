@@ -8,6 +8,25 @@ CREATE TABLE LOCKTABLE (
 );
 
 -- Area 2: Estuder audit log, client configuration, module variables, option types
+CREATE TABLE EXEC02 (
+    Id SERIAL PRIMARY KEY,
+    OptionType VARCHAR(100) NOT NULL
+);
+
+CREATE TABLE CONFIG99 (
+    Id SERIAL PRIMARY KEY,
+    Image BYTEA,
+    ImageName VARCHAR(500),
+    LogoFileData BYTEA,
+    LogoFileName VARCHAR(500),
+    SmtpServer VARCHAR(200),
+    SmtpPort INTEGER,
+    SmtpLogin VARCHAR(200),
+    SmtpPass VARCHAR(200),
+    SmtpSSL BOOLEAN,
+    TrainingProjectId INTEGER NOT NULL DEFAULT 0,
+    OptionTypeId INTEGER NOT NULL DEFAULT 0
+);
 
 
 -- Area 3: ABCP messages, flags, permissions

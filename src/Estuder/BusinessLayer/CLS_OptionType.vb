@@ -62,7 +62,7 @@ Namespace Estuder.BusinessLayer
                 End If
             Catch ex As Exception
                 Dim msg As String
-                msg = String.Format("Administrador Minetra", ex.Message)
+                msg = String.Format("Administrador Minetra: {0}", ex.Message)
                 Console.WriteLine(msg)
                 Throw New Exception(msg)
             End Try
