@@ -28,6 +28,22 @@ CREATE TABLE CONFIG99 (
     OptionTypeId INTEGER NOT NULL DEFAULT 0
 );
 
+CREATE TABLE BITACORA (
+    Id SERIAL PRIMARY KEY,
+    UserId INTEGER NOT NULL,
+    LogType INTEGER NOT NULL,
+    LogMessage TEXT NOT NULL,
+    StationName VARCHAR(200),
+    LogDate TIMESTAMP NOT NULL
+);
+
+CREATE TABLE MODULEVARIABLES (
+    Id SERIAL PRIMARY KEY,
+    OptionType VARCHAR(100) NOT NULL,
+    VariableName VARCHAR(200) NOT NULL,
+    VariableValue VARCHAR(4000)
+);
+
 
 -- Area 3: ABCP messages, flags, permissions
 
