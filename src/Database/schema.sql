@@ -11,7 +11,39 @@ CREATE TABLE LOCKTABLE (
 
 
 -- Area 3: ABCP messages, flags, permissions
+CREATE TABLE MESSAGES (
+    Id SERIAL PRIMARY KEY,
+    MessageType INTEGER NOT NULL,
+    DestinationId INTEGER NOT NULL,
+    SenderId INTEGER NOT NULL,
+    SenderName VARCHAR(200),
+    Message TEXT,
+    HTMLField TEXT,
+    Asunto VARCHAR(500),
+    NeedReadConfirmation BOOLEAN NOT NULL DEFAULT FALSE,
+    IdConfirmationMessage INTEGER NOT NULL DEFAULT 0,
+    InitialDate TIMESTAMP NOT NULL,
+    FinalDate TIMESTAMP NOT NULL,
+    ScheduleCode VARCHAR(100),
+    Ubicacion VARCHAR(500),
+    Readed BOOLEAN NOT NULL DEFAULT FALSE,
+    SenderDeleted BOOLEAN NOT NULL DEFAULT FALSE
+);
 
+CREATE TABLE PERMISSIONS (
+    Id SERIAL PRIMARY KEY,
+    SystemId INTEGER NOT NULL,
+    Index INTEGER NOT NULL,
+    Description VARCHAR(500),
+    UserDefault BOOLEAN NOT NULL DEFAULT FALSE
+);
+
+-- Users, read by the stand-in for LORVAVEX.PROCNASA.BusinessLayer.CLS_User (stubs/PROCNASA_CLS_User.vb).
+CREATE TABLE USERS (
+    Id SERIAL PRIMARY KEY,
+    Email VARCHAR(200),
+    UseMail BOOLEAN NOT NULL DEFAULT FALSE
+);
 
 -- Area 4: Estuder menus
 
