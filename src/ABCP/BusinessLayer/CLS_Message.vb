@@ -131,6 +131,7 @@ Namespace ABCP.BusinessLayer
                                                   FlagInfo.Asunto, FlagInfo.Message,
                                                   FlagInfo.InitialDate, FlagInfo.FinalDate,
                                                   FlagInfo.Ubicacion)
+                        Result = True
                     End If
                 End If
             End If
@@ -262,6 +263,7 @@ Namespace ABCP.BusinessLayer
                 ' CInt throws if SmtpPort is not numeric, and that error is rewrapped below like
                 ' any other.
                 Call CLS_Email.SendEmailMessage(SmtpServer, CInt(SmtpPort), SmtpLogin, SmtpPass, StrFrom, DisplayNameFrom, StrTo, StrSubject, StrMessage, HighPriority, UseHTML, AttachFileList, EnableSSL)
+                Return True
             Catch ex As Exception
                 ' Only the message is kept, so the original exception type and stack trace do not
                 ' reach the caller.
