@@ -465,8 +465,8 @@ Namespace eBook.BusinessLayer
                      ' Late-bound call. The match is against the trimmed upper-case name, so a
                      ' default book must report its name in upper case. A Nothing BookName throws
                      ' here and is wrapped.
-                     If _HelpTemplate.GetBookInstance.GetBookName = BookName.Trim.ToUpper Then
-                        _HelpTemplate.VerifyDefaultBookHelps()
+                     If _HelpTemplate.Book_Name = BookName.Trim.ToUpper Then
+                        _HelpTemplate.VerifyHelpinFields()
                      End If
                   End If
                Next
