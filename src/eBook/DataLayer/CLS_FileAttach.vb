@@ -1,7 +1,7 @@
 Namespace eBook.DataLayer
     ''' <summary>
     ''' Files attached to a program section and id (table dbEf_FileAttach). FileSize is read as the
-    ''' length of the stored data.
+    ''' length of the stored data; an update without FileData keeps the stored data.
     ''' </summary>
     Public Class CLS_FileAttach
         Public Property ConnectionString As String
@@ -65,7 +65,7 @@ Namespace eBook.DataLayer
         Public Function Update(ByVal Info As EntityObjects.CLS_FileAttachInfo) As Integer
             With Info
                 Return Common.DataLayer.CLS_DataAccess.ExecuteNonQuery(Me.ConnectionString,
-                    "UPDATE dbEf_FileAttach SET FileName = @p1, FileData = @p2, ContentType = @p3, ProgramSec = @p4, IdSec = @p5 WHERE Id = @p0",
+                    "UPDATE dbEf_FileAttach SET FileName = @p1, FileData = COALESCE(@p2, FileData), ContentType = @p3, ProgramSec = @p4, IdSec = @p5 WHERE Id = @p0",
                     .Id, .FileName, .FileData, .ContentType, .ProgramSec, .IdSec)
             End With
         End Function
