@@ -8,10 +8,11 @@ Public Class eBookFieldAttachmentTests
     Implements IDisposable
 
     Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "ebook-area7-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly Attachments As New CLS_FileFieldAttachmentBAL
+    Private ReadOnly Attachments As CLS_FileFieldAttachmentBAL
 
     Public Sub New()
         Configure("FILEFIELDATTACH")
+        Attachments = New CLS_FileFieldAttachmentBAL
         Directory.CreateDirectory(Folder)
     End Sub
 
