@@ -14,6 +14,37 @@ CREATE TABLE LOCKTABLE (
 
 
 -- Area 4: Estuder menus
+CREATE TABLE NIVMEN00 (
+    ID_NIVMEN00 SERIAL PRIMARY KEY,
+    IsActive BOOLEAN NOT NULL DEFAULT FALSE,
+    ParentId INTEGER NOT NULL DEFAULT 0,
+    OptionName VARCHAR(200),
+    Description VARCHAR(500),
+    SystemId INTEGER NOT NULL DEFAULT 0,
+    ProgramCode VARCHAR(100)
+);
+
+CREATE TABLE FILE01 (
+    ID_FILE01 SERIAL PRIMARY KEY,
+    ID_NIVMEN00 INTEGER NOT NULL,
+    FileFullPath VARCHAR(1000),
+    Parameters VARCHAR(1000),
+    ItemType INTEGER NOT NULL DEFAULT 0,
+    LongDescription VARCHAR(1000),
+    ShortDescription VARCHAR(200),
+    ProgramCode VARCHAR(100),
+    Icon BYTEA,
+    UrlDocumentation VARCHAR(1000)
+);
+
+CREATE TABLE MENUPERMITIONS (
+    Id SERIAL PRIMARY KEY,
+    Initials VARCHAR(50),
+    PositionCode VARCHAR(50),
+    GroupCode VARCHAR(50),
+    ItemId INTEGER NOT NULL,
+    Permition BOOLEAN NOT NULL
+);
 
 
 -- Area 5: local licence, product version
