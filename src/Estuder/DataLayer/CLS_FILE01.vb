@@ -69,11 +69,11 @@ Namespace Estuder.DataLayer
                 Info.MenuId, Info.FileFullPath, Info.Parameters, Info.ItemType, Info.LongDescription, Info.ShortDescription, Info.ProgramCode, Info.Icon, Info.UrlDocumentation))
         End Function
 
-        ''' <summary>Updates the option of that id and returns the id.</summary>
+        ''' <summary>Updates the option of that id and returns the id; an Icon of Nothing (read without the file) keeps the stored one.</summary>
         Public Function Update(ByVal Info As EntityObjects.CLS_MenuOptionInfo) As Integer
             Common.DataLayer.CLS_DataAccess.ExecuteNonQuery(ConnectionString,
                 "UPDATE FILE01 SET ID_NIVMEN00 = @p0, FileFullPath = @p1, Parameters = @p2, ItemType = @p3, LongDescription = @p4, ShortDescription = @p5, " &
-                "ProgramCode = @p6, Icon = @p7, UrlDocumentation = @p8 WHERE ID_FILE01 = @p9",
+                "ProgramCode = @p6, Icon = COALESCE(@p7, Icon), UrlDocumentation = @p8 WHERE ID_FILE01 = @p9",
                 Info.MenuId, Info.FileFullPath, Info.Parameters, Info.ItemType, Info.LongDescription, Info.ShortDescription, Info.ProgramCode, Info.Icon, Info.UrlDocumentation, Info.Id)
             Return Info.Id
         End Function
