@@ -26,5 +26,36 @@ CREATE TABLE LOCKTABLE (
 
 
 -- Area 8: eBook internal books
+CREATE TABLE iDirectoryConfig (
+    Id SERIAL PRIMARY KEY,
+    BookId INTEGER NOT NULL,
+    Code VARCHAR(100) NOT NULL,
+    Description VARCHAR(500),
+    Name VARCHAR(500),
+    DefaultCodeSequence INTEGER
+);
+
+CREATE TABLE VariablesProyecto (
+    Prva_Id SERIAL PRIMARY KEY,
+    Pro_Programa VARCHAR(100),
+    Sec_Seccion VARCHAR(100),
+    Pva_Variable VARCHAR(100),
+    Pva_Tipo VARCHAR(50),
+    Pva_VALCAR VARCHAR(50),
+    Pva_TextoMemo TEXT,
+    Pva_ValNum NUMERIC NOT NULL DEFAULT 0,
+    Pva_ValFec TIMESTAMP,
+    Pva_Pk TEXT
+);
+
+CREATE TABLE TiposAct_Sistema (
+    Tac_Id SERIAL PRIMARY KEY,
+    Tac_Nombre TEXT NOT NULL
+);
+
+CREATE TABLE REPORTES_info (
+    Id SERIAL PRIMARY KEY,
+    Modified INTEGER NOT NULL DEFAULT 0
+);
 
 
