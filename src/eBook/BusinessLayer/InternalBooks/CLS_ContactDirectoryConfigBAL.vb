@@ -134,7 +134,7 @@ Public Class CLS_ContactDirectoryConfigBAL
             DefaultDirectory.Code = "iDirectorioSistema"
             DefaultDirectory.Description = "Especifica los datos principales del directorio que contiene los registros."
             DefaultDirectory.Name = "DirectorioSistema"
-            Me._bookdataLayer.Insert(DefaultDirectory)
+            Return Me._bookdataLayer.Insert(DefaultDirectory)
         Else
             Throw New Exception("El libro de configuración de directorios no es valido")
         End If

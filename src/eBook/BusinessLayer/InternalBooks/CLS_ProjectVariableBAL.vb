@@ -134,7 +134,7 @@ Namespace eBook.BusinessLayer.InternalBooks
                 ProjectVariableInfo.VariableName = "UltMes"
                 ProjectVariableInfo.NumeroValue = Now.Date.Month
 
-                ' Save throws unless VariableType is non-Nothing, and that field is not set here.
+                ' VariableType is not set here: it keeps the String.Empty it starts at, which Save accepts.
                 Save(ProjectVariableInfo)
 
                 ' A fresh instance keeps no field from the month record, so Id is back at its
