@@ -66,6 +66,12 @@ Public Class eBookInternalBooksTests
         Assert.Equal(Id, New CLS_ContactDirectoryConfigBAL().GetOrInstallDefaultDirectory())
         Assert.Equal(Books, Count("SELECT COUNT(*) FROM CONF_BLOQ"))
         Assert.Equal(1, Directories.GetSimpleHelpTable().Rows.Count)
+
+        ' The configuration lost while the book stays: only the configuration comes back, on that book.
+        Directories.Delete(Id)
+        Assert.NotEqual(Id, Directories.GetOrInstallDefaultDirectory())
+        Assert.Equal(Book.Id, Directories.GetDefaultDirectoryConfig().BookId)
+        Assert.Equal(Books, Count("SELECT COUNT(*) FROM CONF_BLOQ"))
     End Sub
 
     <Fact>
