@@ -21,23 +21,21 @@ Namespace ABCP.DataLayer
             Return Common.DataLayer.CLS_DataAccess.ExecuteNonQuery(ConnectionString, Sql, Parameters)
         End Function
 
-        Private Function Text(ByVal Value As Object) As String
-            If IsDBNull(Value) Then Return Nothing
-            Return CStr(Value)
-        End Function
-
         Private Function ToList(ByVal Table As DataTable) As List(Of EntityObjects.CLS_MessageInfo)
             Dim Result As New List(Of EntityObjects.CLS_MessageInfo)
             For Each Row As DataRow In Table.Rows
                 Result.Add(New EntityObjects.CLS_MessageInfo With {
                     .Id = CInt(Row("Id")), .MessageType = CInt(Row("MessageType")),
                     .DestinationId = CInt(Row("DestinationId")), .SenderId = CInt(Row("SenderId")),
-                    .SenderName = Text(Row("SenderName")), .Message = Text(Row("Message")),
-                    .HTMLField = Text(Row("HTMLField")), .Asunto = Text(Row("Asunto")),
+                    .SenderName = Common.DataLayer.CLS_DataAccess.Value(Row, "SenderName"),
+                    .Message = Common.DataLayer.CLS_DataAccess.Value(Row, "Message"),
+                    .HTMLField = Common.DataLayer.CLS_DataAccess.Value(Row, "HTMLField"),
+                    .Asunto = Common.DataLayer.CLS_DataAccess.Value(Row, "Asunto"),
                     .NeedReadConfirmation = CBool(Row("NeedReadConfirmation")),
                     .IdConfirmationMessage = CInt(Row("IdConfirmationMessage")),
                     .InitialDate = CDate(Row("InitialDate")), .FinalDate = CDate(Row("FinalDate")),
-                    .ScheduleCode = Text(Row("ScheduleCode")), .Ubicacion = Text(Row("Ubicacion")),
+                    .ScheduleCode = Common.DataLayer.CLS_DataAccess.Value(Row, "ScheduleCode"),
+                    .Ubicacion = Common.DataLayer.CLS_DataAccess.Value(Row, "Ubicacion"),
                     .Readed = CBool(Row("Readed"))})
             Next
             Return Result
@@ -76,20 +74,11 @@ Namespace ABCP.DataLayer
         ''' </summary>
         Public Function FindBy(ByVal Info As EntityObjects.CLS_MessageInfo) As List(Of EntityObjects.CLS_MessageInfo)
             Dim Values As New List(Of Object)
-            Dim Sql As String = "SELECT * FROM MESSAGES WHERE TRUE"
-            If Info.Id > 0 Then Sql &= Criterion("Id", Info.Id, Values)
-            If Info.DestinationId > 0 Then Sql &= Criterion("DestinationId", Info.DestinationId, Values)
-            If Info.SenderId > 0 Then Sql &= Criterion("SenderId", Info.SenderId, Values)
-            If Not String.IsNullOrEmpty(Info.SenderName) Then Sql &= Criterion("SenderName", Info.SenderName, Values)
-            If Not String.IsNullOrEmpty(Info.Asunto) Then Sql &= Criterion("Asunto", Info.Asunto, Values)
-            If Not String.IsNullOrEmpty(Info.ScheduleCode) Then Sql &= Criterion("ScheduleCode", Info.ScheduleCode, Values)
+            Dim Sql As String = "SELECT * FROM MESSAGES WHERE TRUE" &
+                Common.DataLayer.CLS_DataAccess.Where(New Dictionary(Of String, Object) From {
+                {"Id", Math.Max(Info.Id, 0)}, {"DestinationId", Math.Max(Info.DestinationId, 0)}, {"SenderId", Math.Max(Info.SenderId, 0)},
+                {"SenderName", Info.SenderName}, {"Asunto", Info.Asunto}, {"ScheduleCode", Info.ScheduleCode}}, Values)
             Return ToList(GetTable(Sql & " ORDER BY Id", Values.ToArray()))
-        End Function
-
-        ''' <summary>Adds Value to Values and gives the condition on Column that names its parameter.</summary>
-        Private Function Criterion(ByVal Column As String, ByVal Value As Object, ByVal Values As List(Of Object)) As String
-            Values.Add(Value)
-            Return String.Format(" AND {0} = @p{1}", Column, Values.Count - 1)
         End Function
 
         ''' <summary>The message with that id, or Nothing.</summary>

@@ -14,7 +14,7 @@ Namespace ABCP.DataLayer
             If Table.Rows.Count = 0 Then Return Nothing
             Dim Row As DataRow = Table.Rows(0)
             Return New EntityObjects.CLS_PermissionInfo With {.Id = CInt(Row("Id")), .SystemId = CInt(Row("SystemId")),
-                .Index = CInt(Row("Index")), .Description = If(IsDBNull(Row("Description")), Nothing, CStr(Row("Description"))),
+                .Index = CInt(Row("Index")), .Description = Common.DataLayer.CLS_DataAccess.Value(Row, "Description"),
                 .UserDefault = CBool(Row("UserDefault"))}
         End Function
 

@@ -18,9 +18,9 @@ Namespace Chk_Net.DataLayer
             Dim Row As DataRow = Table.Rows(0)
             Return New CLS_LocalLicenseInfo With {
                 .Id = CInt(Row("Id")),
-                .SerialKey = If(IsDBNull(Row("SerialKey")), Nothing, CStr(Row("SerialKey"))),
-                .LicenseKey = If(IsDBNull(Row("LicenseKey")), Nothing, CStr(Row("LicenseKey"))),
-                .ExpirationDate = If(IsDBNull(Row("ExpirationDate")), Nothing, CDate(Row("ExpirationDate")))}
+                .SerialKey = CLS_DataAccess.Value(Row, "SerialKey"),
+                .LicenseKey = CLS_DataAccess.Value(Row, "LicenseKey"),
+                .ExpirationDate = CLS_DataAccess.Value(Row, "ExpirationDate")}
         End Function
 
         ''' <summary>Id 0 inserts, any other Id updates. Returns the record's Id, or 0 when no record has it.</summary>

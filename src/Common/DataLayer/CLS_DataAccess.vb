@@ -15,6 +15,23 @@ Namespace Common.DataLayer
             Return Nothing
         End Function
 
+        ''' <summary>The value in that column, or Nothing when it is NULL.</summary>
+        Public Shared Function Value(ByVal Row As DataRow, ByVal Column As String) As Object
+            If IsDBNull(Row(Column)) Then Return Nothing
+            Return Row(Column)
+        End Function
+
+        ''' <summary>" AND column = @pN" for each value set (not Nothing, 0 or empty), adding the values to Values.</summary>
+        Public Shared Function Where(ByVal Filters As Dictionary(Of String, Object), ByVal Values As List(Of Object)) As String
+            Dim Sql As String = String.Empty
+            For Each Filter As KeyValuePair(Of String, Object) In Filters
+                If Filter.Value Is Nothing OrElse Filter.Value.Equals(0) OrElse Filter.Value.Equals(String.Empty) Then Continue For
+                Sql &= " AND " & Filter.Key & " = @p" & Values.Count
+                Values.Add(Filter.Value)
+            Next
+            Return Sql
+        End Function
+
         Private Shared Function CreateCommand(ByVal Connection As NpgsqlConnection, ByVal Sql As String, ByVal Parameters() As Object) As NpgsqlCommand
             Dim Command As New NpgsqlCommand(Sql, Connection)
             For i As Integer = 0 To Parameters.Length - 1

@@ -45,7 +45,7 @@ Namespace Estuder.DataLayer
             For Each Row As DataRow In Table.Rows
                 List.Add(New EntityObjects.CLS_BitacoraInfo With {
                     .Id = CInt(Row("Id")), .UserId = CInt(Row("UserId")), .LogType = CInt(Row("LogType")),
-                    .LogMessage = CStr(Row("LogMessage")), .StationName = If(IsDBNull(Row("StationName")), Nothing, CStr(Row("StationName"))),
+                    .LogMessage = CStr(Row("LogMessage")), .StationName = Common.DataLayer.CLS_DataAccess.Value(Row, "StationName"),
                     .LogDate = CDate(Row("LogDate"))})
             Next
             Return List

@@ -10,11 +10,6 @@ Namespace Estuder.DataLayer
             ConnectionString = Common.DataLayer.CLS_DataAccess.DefaultConnectionString()
         End Sub
 
-        Private Shared Function Value(ByVal Row As DataRow, ByVal Column As String) As Object
-            If IsDBNull(Row(Column)) Then Return Nothing
-            Return Row(Column)
-        End Function
-
         Private Shared Function ReadConfig(ByVal ConnectionString As String) As EntityObjects.CLS_EstuderConfigurationInfo
             Dim Table As DataTable = Common.DataLayer.CLS_DataAccess.GetDataTable(ConnectionString,
                 "SELECT Id, Image, ImageName, LogoFileData, LogoFileName, SmtpServer, SmtpPort, SmtpLogin, SmtpPass, SmtpSSL " &
@@ -22,10 +17,11 @@ Namespace Estuder.DataLayer
             If Table.Rows.Count = 0 Then Return Nothing
             Dim Row As DataRow = Table.Rows(0)
             Return New EntityObjects.CLS_EstuderConfigurationInfo With {
-                .Id = CInt(Row("Id")), .Image = Value(Row, "Image"), .ImageName = Value(Row, "ImageName"),
-                .LogoFileData = Value(Row, "LogoFileData"), .LogoFileName = Value(Row, "LogoFileName"),
-                .SmtpServer = Value(Row, "SmtpServer"), .SmtpPort = Value(Row, "SmtpPort"), .SmtpLogin = Value(Row, "SmtpLogin"),
-                .SmtpPass = Value(Row, "SmtpPass"), .SmtpSSL = Value(Row, "SmtpSSL")}
+                .Id = CInt(Row("Id")), .Image = Common.DataLayer.CLS_DataAccess.Value(Row, "Image"),
+                .ImageName = Common.DataLayer.CLS_DataAccess.Value(Row, "ImageName"), .LogoFileData = Common.DataLayer.CLS_DataAccess.Value(Row, "LogoFileData"),
+                .LogoFileName = Common.DataLayer.CLS_DataAccess.Value(Row, "LogoFileName"), .SmtpServer = Common.DataLayer.CLS_DataAccess.Value(Row, "SmtpServer"),
+                .SmtpPort = Common.DataLayer.CLS_DataAccess.Value(Row, "SmtpPort"), .SmtpLogin = Common.DataLayer.CLS_DataAccess.Value(Row, "SmtpLogin"),
+                .SmtpPass = Common.DataLayer.CLS_DataAccess.Value(Row, "SmtpPass"), .SmtpSSL = Common.DataLayer.CLS_DataAccess.Value(Row, "SmtpSSL")}
         End Function
 
         ''' <summary>The stored configuration, or Nothing when none is stored.</summary>

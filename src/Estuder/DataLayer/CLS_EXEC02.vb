@@ -58,16 +58,10 @@ Namespace Estuder.DataLayer
 
         ''' <summary>The option types matching the values set in the criteria (an Id other than 0, a non-empty OptionType).</summary>
         Public Function FindBy(ByVal Criteria As EntityObjects.CLS_OptionTypeInfo) As List(Of EntityObjects.CLS_OptionTypeInfo)
-            Dim Sql As String = "SELECT Id, OptionType FROM EXEC02 WHERE 1 = 1"
             Dim Values As New List(Of Object)
-            If Criteria.Id <> 0 Then
-                Sql &= " AND Id = @p" & Values.Count
-                Values.Add(Criteria.Id)
-            End If
-            If Not String.IsNullOrEmpty(Criteria.OptionType) Then
-                Sql &= " AND OptionType = @p" & Values.Count
-                Values.Add(Criteria.OptionType)
-            End If
+            Dim Sql As String = "SELECT Id, OptionType FROM EXEC02 WHERE 1 = 1" &
+                Common.DataLayer.CLS_DataAccess.Where(New Dictionary(Of String, Object) From {
+                {"Id", Criteria.Id}, {"OptionType", Criteria.OptionType}}, Values)
             Return ToList(Common.DataLayer.CLS_DataAccess.GetDataTable(ConnectionString, Sql & " ORDER BY Id", Values.ToArray()))
         End Function
 

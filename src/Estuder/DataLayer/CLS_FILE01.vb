@@ -20,37 +20,20 @@ Namespace Estuder.DataLayer
                 If(IncludeFile, ", Icon", String.Empty)
         End Function
 
-        ''' <summary>The text in that column, or Nothing when it is NULL.</summary>
-        Friend Shared Function Text(ByVal Row As DataRow, ByVal Name As String) As String
-            If IsDBNull(Row(Name)) Then Return Nothing
-            Return CStr(Row(Name))
-        End Function
-
-        ''' <summary>" AND column = @pN" for each value set (not Nothing, 0 or empty), adding the values to Values.</summary>
-        Friend Shared Function Where(ByVal Filters As Dictionary(Of String, Object), ByVal Values As List(Of Object)) As String
-            Dim Sql As String = String.Empty
-            For Each Filter As KeyValuePair(Of String, Object) In Filters
-                If Filter.Value Is Nothing OrElse Filter.Value.Equals(0) OrElse Filter.Value.Equals(String.Empty) Then Continue For
-                Sql &= " AND " & Filter.Key & " = @p" & Values.Count
-                Values.Add(Filter.Value)
-            Next
-            Return Sql
-        End Function
-
         Private Shared Function ToList(ByVal Table As DataTable) As List(Of EntityObjects.CLS_MenuOptionInfo)
             Dim List As New List(Of EntityObjects.CLS_MenuOptionInfo)
             For Each Row As DataRow In Table.Rows
                 Dim Info As New EntityObjects.CLS_MenuOptionInfo
                 Info.Id = CInt(Row("ID_FILE01"))
                 Info.MenuId = CInt(Row("ID_NIVMEN00"))
-                Info.FileFullPath = Text(Row, "FileFullPath")
-                Info.Parameters = Text(Row, "Parameters")
+                Info.FileFullPath = Common.DataLayer.CLS_DataAccess.Value(Row, "FileFullPath")
+                Info.Parameters = Common.DataLayer.CLS_DataAccess.Value(Row, "Parameters")
                 Info.ItemType = CInt(Row("ItemType"))
-                Info.LongDescription = Text(Row, "LongDescription")
-                Info.ShortDescription = Text(Row, "ShortDescription")
-                Info.ProgramCode = Text(Row, "ProgramCode")
-                Info.UrlDocumentation = Text(Row, "UrlDocumentation")
-                If Table.Columns.Contains("Icon") AndAlso Not IsDBNull(Row("Icon")) Then Info.Icon = CType(Row("Icon"), Byte())
+                Info.LongDescription = Common.DataLayer.CLS_DataAccess.Value(Row, "LongDescription")
+                Info.ShortDescription = Common.DataLayer.CLS_DataAccess.Value(Row, "ShortDescription")
+                Info.ProgramCode = Common.DataLayer.CLS_DataAccess.Value(Row, "ProgramCode")
+                Info.UrlDocumentation = Common.DataLayer.CLS_DataAccess.Value(Row, "UrlDocumentation")
+                If Table.Columns.Contains("Icon") Then Info.Icon = Common.DataLayer.CLS_DataAccess.Value(Row, "Icon")
                 List.Add(Info)
             Next
             Return List
@@ -88,7 +71,8 @@ Namespace Estuder.DataLayer
         ''' </summary>
         Public Function FindBy(ByVal Criteria As EntityObjects.CLS_MenuOptionInfo, ByVal IncludeFile As Boolean) As List(Of EntityObjects.CLS_MenuOptionInfo)
             Dim Values As New List(Of Object)
-            Dim Sql As String = "SELECT " & Columns(IncludeFile) & " FROM FILE01 WHERE 1 = 1" & Where(New Dictionary(Of String, Object) From {
+            Dim Sql As String = "SELECT " & Columns(IncludeFile) & " FROM FILE01 WHERE 1 = 1" &
+                Common.DataLayer.CLS_DataAccess.Where(New Dictionary(Of String, Object) From {
                 {"ID_FILE01", Criteria.Id}, {"ID_NIVMEN00", Criteria.MenuId}, {"ItemType", Criteria.ItemType},
                 {"FileFullPath", Criteria.FileFullPath}, {"Parameters", Criteria.Parameters}, {"LongDescription", Criteria.LongDescription},
                 {"ShortDescription", Criteria.ShortDescription}, {"ProgramCode", Criteria.ProgramCode}, {"UrlDocumentation", Criteria.UrlDocumentation}}, Values)

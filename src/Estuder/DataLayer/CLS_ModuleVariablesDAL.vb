@@ -33,29 +33,16 @@ Namespace Estuder.DataLayer
 
         ''' <summary>The variables matching the values set in the criteria (an Id other than 0, non-empty strings).</summary>
         Public Function findBy(ByVal Criteria As EntityObjects.CLS_ModuleVariablesInfo) As EntityObjects.CLS_ModuleVariablesInfo()
-            Dim Sql As String = SelectVariables & " WHERE 1 = 1"
             Dim Values As New List(Of Object)
-            If Criteria.Id <> 0 Then
-                Sql &= " AND Id = @p" & Values.Count
-                Values.Add(Criteria.Id)
-            End If
-            If Not String.IsNullOrEmpty(Criteria.OptionType) Then
-                Sql &= " AND OptionType = @p" & Values.Count
-                Values.Add(Criteria.OptionType)
-            End If
-            If Not String.IsNullOrEmpty(Criteria.VariableName) Then
-                Sql &= " AND VariableName = @p" & Values.Count
-                Values.Add(Criteria.VariableName)
-            End If
-            If Not String.IsNullOrEmpty(Criteria.VariableValue) Then
-                Sql &= " AND VariableValue = @p" & Values.Count
-                Values.Add(Criteria.VariableValue)
-            End If
+            Dim Sql As String = SelectVariables & " WHERE 1 = 1" &
+                Common.DataLayer.CLS_DataAccess.Where(New Dictionary(Of String, Object) From {
+                {"Id", Criteria.Id}, {"OptionType", Criteria.OptionType}, {"VariableName", Criteria.VariableName},
+                {"VariableValue", Criteria.VariableValue}}, Values)
             Dim List As New List(Of EntityObjects.CLS_ModuleVariablesInfo)
             For Each Row As DataRow In Common.DataLayer.CLS_DataAccess.GetDataTable(ConnectionString, Sql & " ORDER BY Id", Values.ToArray()).Rows
                 List.Add(New EntityObjects.CLS_ModuleVariablesInfo With {
                     .Id = CInt(Row("Id")), .OptionType = CStr(Row("OptionType")), .VariableName = CStr(Row("VariableName")),
-                    .VariableValue = If(IsDBNull(Row("VariableValue")), Nothing, CStr(Row("VariableValue")))})
+                    .VariableValue = Common.DataLayer.CLS_DataAccess.Value(Row, "VariableValue")})
             Next
             Return List.ToArray()
         End Function

@@ -23,10 +23,10 @@ Namespace Estuder.DataLayer
                 Info.Id = CInt(Row("ID_NIVMEN00"))
                 Info.IsActive = CBool(Row("IsActive"))
                 Info.ParentId = CInt(Row("ParentId"))
-                Info.OptionName = CLS_FILE01.Text(Row, "OptionName")
-                Info.Description = CLS_FILE01.Text(Row, "Description")
+                Info.OptionName = Common.DataLayer.CLS_DataAccess.Value(Row, "OptionName")
+                Info.Description = Common.DataLayer.CLS_DataAccess.Value(Row, "Description")
                 Info.SystemId = CInt(Row("SystemId"))
-                Info.ProgramCode = CLS_FILE01.Text(Row, "ProgramCode")
+                Info.ProgramCode = Common.DataLayer.CLS_DataAccess.Value(Row, "ProgramCode")
                 List.Add(Info)
             Next
             Return List
@@ -57,7 +57,8 @@ Namespace Estuder.DataLayer
         ''' </summary>
         Public Function FindBy(ByVal Menu As EntityObjects.CLS_MenuInfo) As List(Of EntityObjects.CLS_MenuInfo)
             Dim Values As New List(Of Object)
-            Dim Sql As String = "SELECT " & Columns & " FROM NIVMEN00 WHERE 1 = 1" & CLS_FILE01.Where(New Dictionary(Of String, Object) From {
+            Dim Sql As String = "SELECT " & Columns & " FROM NIVMEN00 WHERE 1 = 1" &
+                Common.DataLayer.CLS_DataAccess.Where(New Dictionary(Of String, Object) From {
                 {"ID_NIVMEN00", Menu.Id}, {"ParentId", Menu.ParentId}, {"OptionName", Menu.OptionName},
                 {"Description", Menu.Description}, {"SystemId", Menu.SystemId}, {"ProgramCode", Menu.ProgramCode}}, Values)
             Return ToList(Common.DataLayer.CLS_DataAccess.GetDataTable(ConnectionString, Sql & " ORDER BY ID_NIVMEN00", Values.ToArray()))

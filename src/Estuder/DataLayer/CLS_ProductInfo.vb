@@ -15,7 +15,7 @@ Namespace Estuder.DataLayer
             If Table.Rows.Count = 0 Then Return Nothing
             Return New EntityObjects.CLS_ProductInfo With {
                 .Id = CInt(Table.Rows(0)("Id")),
-                .EstuderVersion = If(IsDBNull(Table.Rows(0)("EstuderVersion")), Nothing, CStr(Table.Rows(0)("EstuderVersion")))}
+                .EstuderVersion = CLS_DataAccess.Value(Table.Rows(0), "EstuderVersion")}
         End Function
 
         ''' <summary>Returns the new Id.</summary>

@@ -20,12 +20,12 @@ Namespace eBook.DataLayer
             Dim Book As New EntityObjects.CLS_BookInfo With {.Id = Row("Id"), .Name = Row("Name")}
             If Row.Table.Columns.Contains("ModuleName") Then
                 With Book
-                    .ModuleName = If(IsDBNull(Row("ModuleName")), Nothing, Row("ModuleName"))
-                    .MandatoryProcess = If(IsDBNull(Row("MandatoryProcess")), Nothing, Row("MandatoryProcess"))
-                    .MandatoryParameters = If(IsDBNull(Row("MandatoryParameters")), Nothing, Row("MandatoryParameters"))
-                    .TemplateId = If(IsDBNull(Row("TemplateId")), 0, Row("TemplateId"))
-                    .HeaderTableName = If(IsDBNull(Row("HeaderTableName")), Nothing, Row("HeaderTableName"))
-                    .DetailTableName = If(IsDBNull(Row("DetailTableName")), Nothing, Row("DetailTableName"))
+                    .ModuleName = Common.DataLayer.CLS_DataAccess.Value(Row, "ModuleName")
+                    .MandatoryProcess = Common.DataLayer.CLS_DataAccess.Value(Row, "MandatoryProcess")
+                    .MandatoryParameters = Common.DataLayer.CLS_DataAccess.Value(Row, "MandatoryParameters")
+                    .TemplateId = Common.DataLayer.CLS_DataAccess.Value(Row, "TemplateId")
+                    .HeaderTableName = Common.DataLayer.CLS_DataAccess.Value(Row, "HeaderTableName")
+                    .DetailTableName = Common.DataLayer.CLS_DataAccess.Value(Row, "DetailTableName")
                     .IsExcelBook = Row("IsExcelBook")
                     .IsInternalBook = Row("IsInternalBook")
                     .IsWorkSpace = Row("IsWorkSpace")
@@ -38,23 +38,13 @@ Namespace eBook.DataLayer
         End Function
 
         Private Function Find(ByVal Columns As String, ByVal Book As EntityObjects.CLS_BookInfo) As List(Of EntityObjects.CLS_BookInfo)
-            Dim Sql As String = "SELECT " & Columns & " FROM CONF_BLOQ WHERE NOT Deleted"
             Dim Values As New List(Of Object)
-            If Book.Id > 0 Then
-                Values.Add(Book.Id)
-                Sql &= " AND Id = @p" & (Values.Count - 1)
-            End If
+            Dim Sql As String = "SELECT " & Columns & " FROM CONF_BLOQ WHERE NOT Deleted" &
+                Common.DataLayer.CLS_DataAccess.Where(New Dictionary(Of String, Object) From {
+                {"Id", Math.Max(Book.Id, 0)}, {"ModuleName", Book.ModuleName}, {"TemplateId", Math.Max(Book.TemplateId, 0)}}, Values)
             If Not String.IsNullOrEmpty(Book.Name) Then
                 Values.Add(Book.Name)
                 Sql &= " AND lower(Name) = lower(@p" & (Values.Count - 1) & ")"
-            End If
-            If Not String.IsNullOrEmpty(Book.ModuleName) Then
-                Values.Add(Book.ModuleName)
-                Sql &= " AND ModuleName = @p" & (Values.Count - 1)
-            End If
-            If Book.TemplateId > 0 Then
-                Values.Add(Book.TemplateId)
-                Sql &= " AND TemplateId = @p" & (Values.Count - 1)
             End If
             Dim Result As New List(Of EntityObjects.CLS_BookInfo)
             For Each Row As DataRow In Common.DataLayer.CLS_DataAccess.GetDataTable(Me.ConnectionString, Sql & " ORDER BY Id", Values.ToArray()).Rows

@@ -16,14 +16,12 @@ Namespace eBook.DataLayer
             Dim Info As New EntityObjects.CLS_FileAttachInfo
             With Info
                 .Id = Row("Id")
-                .FileName = If(IsDBNull(Row("FileName")), Nothing, Row("FileName"))
+                .FileName = Common.DataLayer.CLS_DataAccess.Value(Row, "FileName")
                 .FileSize = Row("FileSize")
-                .ContentType = If(IsDBNull(Row("ContentType")), Nothing, Row("ContentType"))
-                .ProgramSec = If(IsDBNull(Row("ProgramSec")), Nothing, Row("ProgramSec"))
+                .ContentType = Common.DataLayer.CLS_DataAccess.Value(Row, "ContentType")
+                .ProgramSec = Common.DataLayer.CLS_DataAccess.Value(Row, "ProgramSec")
                 .IdSec = Row("IdSec")
-                If Row.Table.Columns.Contains("FileData") AndAlso Not IsDBNull(Row("FileData")) Then
-                    .FileData = Row("FileData")
-                End If
+                If Row.Table.Columns.Contains("FileData") Then .FileData = Common.DataLayer.CLS_DataAccess.Value(Row, "FileData")
             End With
             Return Info
         End Function
@@ -79,26 +77,13 @@ Namespace eBook.DataLayer
                 "SELECT Id, FileName, ProgramSec, IdSec FROM dbEf_FileAttach ORDER BY Id")
         End Function
 
-        ''' <summary>The files that match the non-empty values of FileAttach (Id, FileName, ProgramSec, IdSec).</summary>
+        ''' <summary>The files that match the non-empty values of FileAttach (Id and IdSec above 0, FileName, ProgramSec).</summary>
         Public Function FindBy(ByVal FileAttach As EntityObjects.CLS_FileAttachInfo, ByVal IncludeFile As Boolean) As List(Of EntityObjects.CLS_FileAttachInfo)
-            Dim Sql As String = "SELECT " & InfoColumns & If(IncludeFile, ", FileData", "") & " FROM dbEf_FileAttach WHERE TRUE"
             Dim Values As New List(Of Object)
-            If FileAttach.Id > 0 Then
-                Values.Add(FileAttach.Id)
-                Sql &= " AND Id = @p" & (Values.Count - 1)
-            End If
-            If Not String.IsNullOrEmpty(FileAttach.FileName) Then
-                Values.Add(FileAttach.FileName)
-                Sql &= " AND FileName = @p" & (Values.Count - 1)
-            End If
-            If Not String.IsNullOrEmpty(FileAttach.ProgramSec) Then
-                Values.Add(FileAttach.ProgramSec)
-                Sql &= " AND ProgramSec = @p" & (Values.Count - 1)
-            End If
-            If FileAttach.IdSec > 0 Then
-                Values.Add(FileAttach.IdSec)
-                Sql &= " AND IdSec = @p" & (Values.Count - 1)
-            End If
+            Dim Sql As String = "SELECT " & InfoColumns & If(IncludeFile, ", FileData", "") & " FROM dbEf_FileAttach WHERE TRUE" &
+                Common.DataLayer.CLS_DataAccess.Where(New Dictionary(Of String, Object) From {
+                {"Id", Math.Max(FileAttach.Id, 0)}, {"FileName", FileAttach.FileName}, {"ProgramSec", FileAttach.ProgramSec},
+                {"IdSec", Math.Max(FileAttach.IdSec, 0)}}, Values)
             Dim Result As New List(Of EntityObjects.CLS_FileAttachInfo)
             For Each Row As DataRow In Common.DataLayer.CLS_DataAccess.GetDataTable(Me.ConnectionString, Sql & " ORDER BY Id", Values.ToArray()).Rows
                 Result.Add(ToFileAttachInfo(Row))

@@ -69,26 +69,10 @@ Namespace eBook.DataLayer.InternalBooks
         ''' Busca por los campos poblados (Id, BookId, Code, Name); sin ninguno regresa todos.
         ''' </summary>
         Public Function FindBy(ByVal ConfigurationInfo As CLS_ContactDirectoryConfigInfo) As List(Of CLS_ContactDirectoryConfigInfo)
-            Dim Conditions As New List(Of String)
             Dim Values As New List(Of Object)
-            If ConfigurationInfo.Id > 0 Then
-                Conditions.Add("Id = @p" & Values.Count)
-                Values.Add(ConfigurationInfo.Id)
-            End If
-            If ConfigurationInfo.BookId > 0 Then
-                Conditions.Add("BookId = @p" & Values.Count)
-                Values.Add(ConfigurationInfo.BookId)
-            End If
-            If Not String.IsNullOrEmpty(ConfigurationInfo.Code) Then
-                Conditions.Add("Code = @p" & Values.Count)
-                Values.Add(ConfigurationInfo.Code)
-            End If
-            If Not String.IsNullOrEmpty(ConfigurationInfo.Name) Then
-                Conditions.Add("Name = @p" & Values.Count)
-                Values.Add(ConfigurationInfo.Name)
-            End If
-            Dim Sql As String = SelectColumns
-            If Conditions.Count > 0 Then Sql &= " WHERE " & String.Join(" AND ", Conditions)
+            Dim Sql As String = SelectColumns & " WHERE TRUE" & CLS_DataAccess.Where(New Dictionary(Of String, Object) From {
+                {"Id", Math.Max(ConfigurationInfo.Id, 0)}, {"BookId", Math.Max(ConfigurationInfo.BookId, 0)},
+                {"Code", ConfigurationInfo.Code}, {"Name", ConfigurationInfo.Name}}, Values)
             Dim Result As New List(Of CLS_ContactDirectoryConfigInfo)
             For Each Row As DataRow In CLS_DataAccess.GetDataTable(Me.ConnectionString, Sql & " ORDER BY Code", Values.ToArray()).Rows
                 Result.Add(GetDirectoryConfig(Row))

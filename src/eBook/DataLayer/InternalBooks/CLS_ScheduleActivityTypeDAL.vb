@@ -25,18 +25,9 @@ Namespace eBook.DataLayer.InternalBooks
 
         ''' <summary>Busca por Id y nombre cuando vienen poblados; sin ninguno regresa todos.</summary>
         Public Function FindBy(ByVal ActivityTypeInfo As CLS_ScheduleActivityTypeInfo) As List(Of CLS_ScheduleActivityTypeInfo)
-            Dim Conditions As New List(Of String)
             Dim Values As New List(Of Object)
-            If ActivityTypeInfo.Id > 0 Then
-                Conditions.Add("Tac_Id = @p" & Values.Count)
-                Values.Add(ActivityTypeInfo.Id)
-            End If
-            If Not String.IsNullOrEmpty(ActivityTypeInfo.Name) Then
-                Conditions.Add("Tac_Nombre = @p" & Values.Count)
-                Values.Add(ActivityTypeInfo.Name)
-            End If
-            Dim Sql As String = SelectColumns
-            If Conditions.Count > 0 Then Sql &= " WHERE " & String.Join(" AND ", Conditions)
+            Dim Sql As String = SelectColumns & " WHERE TRUE" & CLS_DataAccess.Where(New Dictionary(Of String, Object) From {
+                {"Tac_Id", Math.Max(ActivityTypeInfo.Id, 0)}, {"Tac_Nombre", ActivityTypeInfo.Name}}, Values)
             Dim Result As New List(Of CLS_ScheduleActivityTypeInfo)
             For Each Row As DataRow In CLS_DataAccess.GetDataTable(Me.ConnectionString, Sql & " ORDER BY Tac_Id", Values.ToArray()).Rows
                 Result.Add(GetInfo(Row))
