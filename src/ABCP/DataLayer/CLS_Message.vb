@@ -76,7 +76,7 @@ Namespace ABCP.DataLayer
             Dim Values As New List(Of Object)
             Dim Sql As String = "SELECT * FROM MESSAGES WHERE TRUE" &
                 Common.DataLayer.CLS_DataAccess.Where(New Dictionary(Of String, Object) From {
-                {"Id", Math.Max(Info.Id, 0)}, {"DestinationId", Math.Max(Info.DestinationId, 0)}, {"SenderId", Math.Max(Info.SenderId, 0)},
+                {"Id", Info.Id}, {"DestinationId", Info.DestinationId}, {"SenderId", Info.SenderId},
                 {"SenderName", Info.SenderName}, {"Asunto", Info.Asunto}, {"ScheduleCode", Info.ScheduleCode}}, Values)
             Return ToList(GetTable(Sql & " ORDER BY Id", Values.ToArray()))
         End Function

@@ -41,7 +41,7 @@ Namespace eBook.DataLayer
             Dim Values As New List(Of Object)
             Dim Sql As String = "SELECT " & Columns & " FROM CONF_BLOQ WHERE NOT Deleted" &
                 Common.DataLayer.CLS_DataAccess.Where(New Dictionary(Of String, Object) From {
-                {"Id", Math.Max(Book.Id, 0)}, {"ModuleName", Book.ModuleName}, {"TemplateId", Math.Max(Book.TemplateId, 0)}}, Values)
+                {"Id", Book.Id}, {"ModuleName", Book.ModuleName}, {"TemplateId", Book.TemplateId}}, Values)
             If Not String.IsNullOrEmpty(Book.Name) Then
                 Values.Add(Book.Name)
                 Sql &= " AND lower(Name) = lower(@p" & (Values.Count - 1) & ")"

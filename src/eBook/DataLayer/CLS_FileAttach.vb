@@ -77,13 +77,13 @@ Namespace eBook.DataLayer
                 "SELECT Id, FileName, ProgramSec, IdSec FROM dbEf_FileAttach ORDER BY Id")
         End Function
 
-        ''' <summary>The files that match the non-empty values of FileAttach (Id and IdSec above 0, FileName, ProgramSec).</summary>
+        ''' <summary>The files that match the non-empty values of FileAttach (Id, FileName, ProgramSec, IdSec).</summary>
         Public Function FindBy(ByVal FileAttach As EntityObjects.CLS_FileAttachInfo, ByVal IncludeFile As Boolean) As List(Of EntityObjects.CLS_FileAttachInfo)
             Dim Values As New List(Of Object)
             Dim Sql As String = "SELECT " & InfoColumns & If(IncludeFile, ", FileData", "") & " FROM dbEf_FileAttach WHERE TRUE" &
                 Common.DataLayer.CLS_DataAccess.Where(New Dictionary(Of String, Object) From {
-                {"Id", Math.Max(FileAttach.Id, 0)}, {"FileName", FileAttach.FileName}, {"ProgramSec", FileAttach.ProgramSec},
-                {"IdSec", Math.Max(FileAttach.IdSec, 0)}}, Values)
+                {"Id", FileAttach.Id}, {"FileName", FileAttach.FileName}, {"ProgramSec", FileAttach.ProgramSec},
+                {"IdSec", FileAttach.IdSec}}, Values)
             Dim Result As New List(Of EntityObjects.CLS_FileAttachInfo)
             For Each Row As DataRow In Common.DataLayer.CLS_DataAccess.GetDataTable(Me.ConnectionString, Sql & " ORDER BY Id", Values.ToArray()).Rows
                 Result.Add(ToFileAttachInfo(Row))

@@ -71,7 +71,7 @@ Namespace eBook.DataLayer.InternalBooks
         Public Function FindBy(ByVal ConfigurationInfo As CLS_ContactDirectoryConfigInfo) As List(Of CLS_ContactDirectoryConfigInfo)
             Dim Values As New List(Of Object)
             Dim Sql As String = SelectColumns & " WHERE TRUE" & CLS_DataAccess.Where(New Dictionary(Of String, Object) From {
-                {"Id", Math.Max(ConfigurationInfo.Id, 0)}, {"BookId", Math.Max(ConfigurationInfo.BookId, 0)},
+                {"Id", ConfigurationInfo.Id}, {"BookId", ConfigurationInfo.BookId},
                 {"Code", ConfigurationInfo.Code}, {"Name", ConfigurationInfo.Name}}, Values)
             Dim Result As New List(Of CLS_ContactDirectoryConfigInfo)
             For Each Row As DataRow In CLS_DataAccess.GetDataTable(Me.ConnectionString, Sql & " ORDER BY Code", Values.ToArray()).Rows

@@ -27,7 +27,7 @@ Namespace eBook.DataLayer.InternalBooks
         Public Function FindBy(ByVal ActivityTypeInfo As CLS_ScheduleActivityTypeInfo) As List(Of CLS_ScheduleActivityTypeInfo)
             Dim Values As New List(Of Object)
             Dim Sql As String = SelectColumns & " WHERE TRUE" & CLS_DataAccess.Where(New Dictionary(Of String, Object) From {
-                {"Tac_Id", Math.Max(ActivityTypeInfo.Id, 0)}, {"Tac_Nombre", ActivityTypeInfo.Name}}, Values)
+                {"Tac_Id", ActivityTypeInfo.Id}, {"Tac_Nombre", ActivityTypeInfo.Name}}, Values)
             Dim Result As New List(Of CLS_ScheduleActivityTypeInfo)
             For Each Row As DataRow In CLS_DataAccess.GetDataTable(Me.ConnectionString, Sql & " ORDER BY Tac_Id", Values.ToArray()).Rows
                 Result.Add(GetInfo(Row))
