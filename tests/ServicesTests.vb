@@ -71,6 +71,12 @@ Public Class ServicesTests
         Assert.Equal(Id, License.Save(Stored))
         Assert.Equal("KEY-2", License.GetEntityObject().LicenseKey)
         Assert.Equal(1L, CLS_DataAccess.ExecuteScalar(ConnectionString, "SELECT COUNT(*) FROM LOCALLICENSE"))
+
+        ' A licence installed new is the one read back.
+        Dim NewId As Integer = License.Save(New CLS_LocalLicenseInfo With {.SerialKey = "SER-2", .LicenseKey = "KEY-3", .ExpirationDate = #2031-06-30#})
+        Assert.True(NewId > Id)
+        Assert.Equal(NewId, License.GetEntityObject().Id)
+        Assert.Equal("SER-2", License.GetEntityObject().SerialKey)
     End Sub
 
     <Fact>
@@ -126,6 +132,13 @@ Public Class ServicesTests
             Dim Stored As ProductInfo = Product.GetEntityObject()
             Assert.Equal(Id, Stored.Id)
             Assert.Equal("5.1.0.37", Stored.EstuderVersion)
+
+            ' A record saved new is the one read back, and the one Save() stamps.
+            Dim NewId As Integer = Product.Save(New ProductInfo With {.EstuderVersion = "6.0.0.0"})
+            Assert.True(NewId > Id)
+            Assert.Equal("6.0.0.0", Product.GetEntityObject().EstuderVersion)
+            Assert.Equal(NewId, Product.Save())
+            Assert.Equal(NewId, Product.GetEntityObject().Id)
 
             Dim Failed = Assert.Throws(Of Exception)(Function() Product.Save(Nothing))
             Assert.Equal("Administrador Minetra: El argumento es invalido.", Failed.Message)

@@ -3,17 +3,17 @@ Imports LORVAVEX.MINETRA.CoreFoundation.Chk_Net.EntityObjects
 
 Namespace Chk_Net.DataLayer
     ''' <summary>
-    ''' The local licence (table LOCALLICENSE, one record) and the local copy of the DbMinetra licence
+    ''' The local licence (table LOCALLICENSE, the record saved last) and the local copy of the DbMinetra licence
     ''' record (table DBMINETRALICENSE, keyed by the DbMinetra Id).
     ''' </summary>
     Public Class CLS_LocalLicense
 
         Public Property ConnectionString As String = CLS_DataAccess.DefaultConnectionString()
 
-        ''' <summary>The local licence, or Nothing when none is stored.</summary>
+        ''' <summary>The local licence saved last (the highest Id), or Nothing when none is stored.</summary>
         Public Function GetEntityObject() As CLS_LocalLicenseInfo
             Dim Table As DataTable = CLS_DataAccess.GetDataTable(ConnectionString,
-                "SELECT Id, SerialKey, LicenseKey, ExpirationDate FROM LOCALLICENSE ORDER BY Id LIMIT 1")
+                "SELECT Id, SerialKey, LicenseKey, ExpirationDate FROM LOCALLICENSE ORDER BY Id DESC LIMIT 1")
             If Table.Rows.Count = 0 Then Return Nothing
             Dim Row As DataRow = Table.Rows(0)
             Return New CLS_LocalLicenseInfo With {

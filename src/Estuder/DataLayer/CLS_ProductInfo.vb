@@ -2,16 +2,16 @@ Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
 
 Namespace Estuder.DataLayer
     ''' <summary>
-    ''' The Estuder product record, table PRODUCTINFO (one record).
+    ''' The Estuder product record, table PRODUCTINFO (the record saved last).
     ''' </summary>
     Public Class CLS_ProductInfo
 
         Public Property ConnectionString As String = CLS_DataAccess.DefaultConnectionString()
 
-        ''' <summary>The product record, or Nothing when none is stored.</summary>
+        ''' <summary>The product record saved last (the highest Id), or Nothing when none is stored.</summary>
         Public Function GetEntityObject() As EntityObjects.CLS_ProductInfo
             Dim Table As DataTable = CLS_DataAccess.GetDataTable(ConnectionString,
-                "SELECT Id, EstuderVersion FROM PRODUCTINFO ORDER BY Id LIMIT 1")
+                "SELECT Id, EstuderVersion FROM PRODUCTINFO ORDER BY Id DESC LIMIT 1")
             If Table.Rows.Count = 0 Then Return Nothing
             Return New EntityObjects.CLS_ProductInfo With {
                 .Id = CInt(Table.Rows(0)("Id")),
