@@ -96,6 +96,25 @@ Public Class eBookTests
             Assert.Equal("VEN2|Cierre|Mes=1|False", String.Join("|", .ModuleName, .MandatoryProcess, .MandatoryParameters, .IsWorkSpace))
         End With
         Assert.Equal(1L, CLS_DataAccess.ExecuteScalar(ConnectionString, "SELECT COUNT(*) FROM TEMPLATES"))
+
+        ' Step C: a template given without an Id makes the book's stored template match it.
+        Dim Extra As CLS_Template = NewTemplate()
+        Extra.Fields.Add(Field("Extra", "Cadena", "E", 10))
+        Assert.Equal(Id, Books.VerifyBookStruct(New CLS_BookInfo With {.Name = "Ventas"}, Extra, Created))
+        Assert.Equal(Template.Id, Extra.Id)
+        Assert.Equal("Codigo,Nota,Importe,Fecha,Linea,Detalle,Extra", CLS_DataAccess.ExecuteScalar(ConnectionString,
+            "SELECT string_agg(FieldName, ',' ORDER BY FieldOrder) FROM TEMPLATE_FIELDS WHERE TemplateId = @p0", Template.Id))
+        Assert.Equal(1L, CLS_DataAccess.ExecuteScalar(ConnectionString, "SELECT COUNT(*) FROM TEMPLATES"))
+    End Sub
+
+    <Fact>
+    Public Sub DefaultBookHelpsPutBackTheFlagsAndTextOfAField()
+        Dim Books As New CLS_Book
+        Books.CreateBook(New DefaultBooks.EndUser().GetEndUserBookStructure(DefaultBooks.EndUser.m_DirectoryCode))
+        Dim Stored As String = "SELECT isMandatory || '|' || Read_Only || '|' || Description FROM TEMPLATE_FIELDS WHERE FieldName = 'Nombre'"
+        CLS_DataAccess.ExecuteNonQuery(ConnectionString, "UPDATE TEMPLATE_FIELDS SET isMandatory = false, Read_Only = true, Description = 'X' WHERE FieldName = 'Nombre'")
+        Books.VerifyDefaultBookHelps("iDirectorioSistema")
+        Assert.Equal("true|false|Nombre:", CLS_DataAccess.ExecuteScalar(ConnectionString, Stored))
     End Sub
 
     <Fact>

@@ -390,6 +390,7 @@ Namespace eBook.BusinessLayer
                            ' template.
                            If _BookInfo.TemplateId > 0 Then
                               '----------------------Paso C: asegurar que la Plantilla coincida con el libro!!
+                              If Template.Id = 0 Then Template.Id = _BookInfo.TemplateId
                               Template.VerifyTemplateStruct(Me.ConnectionString, _templateChanged, True)
                            End If
                            Return _BookId

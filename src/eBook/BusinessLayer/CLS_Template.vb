@@ -8,31 +8,33 @@ Namespace eBook.BusinessLayer
 
         ''' <summary>
         ''' Returns the template id. A template with Id 0 is saved with its fields (Changed = True);
-        ''' one with an Id is compared with the fields stored for it and, when they differ
-        ''' (Changed = True), its stored fields are replaced. VerifyOnly only compares: a template
-        ''' with Id 0 then gives 0.
+        ''' one with an Id is compared with the fields stored for it (section, name, type, length,
+        ''' mandatory, read-only and description), and Changed tells whether they differ. UpdateStored
+        ''' then makes the stored fields match: they are replaced by these when they differ.
         ''' </summary>
         Public Function VerifyTemplateStruct(ByVal ConnectionString As String, ByRef Changed As Boolean,
-                                             Optional ByVal VerifyOnly As Boolean = False) As Integer
+                                             Optional ByVal UpdateStored As Boolean = False) As Integer
             Try
                 Dim _dal As New DataLayer.CLS_TemplateDAL(ConnectionString)
                 Changed = False
                 If Me.Id > 0 Then
                     Dim _storedStruct As New List(Of String)
                     For Each _row As DataRow In _dal.GetFields(Me.Id).Rows
-                        _storedStruct.Add((_row("SectionType") & ":" & _row("FieldName") & ":" & _row("FieldType") & ":" & _row("Length")).ToUpper)
+                        _storedStruct.Add((_row("SectionType") & ":" & _row("FieldName") & ":" & _row("FieldType") & ":" & _row("Length") & ":" &
+                                           _row("isMandatory") & ":" & _row("Read_Only") & ":" & _row("Description")).ToUpper)
                     Next
                     Dim _struct As New List(Of String)
                     For Each _field As CLS_Template_Fields In Me.Fields
-                        _struct.Add((_field.SectionType & ":" & _field.FieldName & ":" & _field.FieldType & ":" & _field.Length).ToUpper)
+                        _struct.Add((_field.SectionType & ":" & _field.FieldName & ":" & _field.FieldType & ":" & _field.Length & ":" &
+                                     _field.isMandatory & ":" & _field.Read_Only & ":" & _field.Description).ToUpper)
                     Next
                     Changed = Not _storedStruct.SequenceEqual(_struct)
                 Else
-                    If VerifyOnly Then Return 0
                     Me.Id = _dal.Insert()
                     Changed = True
+                    UpdateStored = True
                 End If
-                If Changed AndAlso Not VerifyOnly Then
+                If Changed AndAlso UpdateStored Then
                     _dal.SaveFields(Me.Id, Me.Fields)
                 End If
                 Return Me.Id

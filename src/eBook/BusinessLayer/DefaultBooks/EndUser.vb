@@ -25,7 +25,7 @@ Namespace eBook.BusinessLayer.DefaultBooks
             Dim BookStruct As CLS_BookStructure = Me.GetEndUserBookStructure(m_DirectoryCode)
             Dim Changed As Boolean
             BookStruct.Template.Id = Book.GetBook(m_DirectoryBookName).TemplateId
-            BookStruct.Template.VerifyTemplateStruct(Book.ConnectionString, Changed)
+            BookStruct.Template.VerifyTemplateStruct(Book.ConnectionString, Changed, True)
         End Sub
 
         ''' <summary>
