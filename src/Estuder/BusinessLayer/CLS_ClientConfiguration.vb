@@ -64,7 +64,7 @@ Namespace Estuder.BusinessLayer
                     Dim EmtpyArray() As Byte = {}
                     ConfigInfo.Image = EmtpyArray
                     ConfigInfo.ImageName = "NONE"
-                    m_LocalLayer.Update(ConfigInfo)
+                    Return m_LocalLayer.Update(ConfigInfo)
                 End If
             Catch ex As Exception
                 Console.WriteLine(String.Format("EXCEPTION => CLS_ClientConfiguration.ClearImage; ex.Message:{0}", ex.Message))
@@ -200,7 +200,7 @@ Namespace Estuder.BusinessLayer
                     Dim EmtpyArray() As Byte = {}
                     ConfigInfo.LogoFileData = EmtpyArray
                     ConfigInfo.LogoFileName = "NONE"
-                    m_LocalLayer.Update(ConfigInfo)
+                    Return m_LocalLayer.Update(ConfigInfo)
                 End If
             Catch ex As Exception
                 Console.WriteLine(String.Format("EXCEPTION => CLS_ClientConfiguration.ClearLogoImage; ex.Message:{0}", ex.Message))
