@@ -105,6 +105,12 @@ Public Class eBookTests
         Assert.Equal("Codigo,Nota,Importe,Fecha,Linea,Detalle,Extra", CLS_DataAccess.ExecuteScalar(ConnectionString,
             "SELECT string_agg(FieldName, ',' ORDER BY FieldOrder) FROM TEMPLATE_FIELDS WHERE TemplateId = @p0", Template.Id))
         Assert.Equal(1L, CLS_DataAccess.ExecuteScalar(ConnectionString, "SELECT COUNT(*) FROM TEMPLATES"))
+
+        ' With no global configuration, the book's settings are stored through its own connection string.
+        LORVAVEX.PROCNASA.GLOBAL.CONFIG = Nothing
+        Books = New CLS_Book With {.ConnectionString = ConnectionString}
+        Books.VerifyBookStruct(New CLS_BookInfo With {.Name = "Ventas", .ModuleName = "VEN3"}, Extra, Created)
+        Assert.Equal("VEN3", Books.GetBook(Id).ModuleName)
     End Sub
 
     <Fact>

@@ -377,13 +377,13 @@ Namespace eBook.BusinessLayer
                               .MandatoryParameters = Book.MandatoryParameters
                            End With
                            Try
-                              ' This new instance takes its connection from the global config, not
-                              ' from this instance's ConnectionString. Save errors are swallowed
-                              ' so verification goes on.
-                              Dim _bookrep As New CLS_Book()
+                              ' This new instance takes this instance's ConnectionString. A save
+                              ' error ends the verification with that error.
+                              Dim _bookrep As New CLS_Book() With {.ConnectionString = Me.ConnectionString}
                               _bookrep.Save(_BookInfo)
                            Catch ex As Exception
                               'Catch to handle an unexpected situation in the saving book information
+                              Throw ex
                            End Try
 
                            ' Structure checks run only when the stored book is linked to a

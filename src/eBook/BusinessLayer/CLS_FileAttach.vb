@@ -132,6 +132,7 @@ Namespace eBook.BusinessLayer
                     ' The limit is 10 * 1024 * 1024 = 10,485,760 bytes, so a file of exactly that
                     ' size is still accepted.
                     If fileStream.Length > 10 * 1024 * 1024 Then
+                        fileStream.Close()
                         Throw New Exception("No es posible subir documentos con un tamaño superior a 10 Mb")
                     Else
                         FileAttachInfo.FileName = file.Name
