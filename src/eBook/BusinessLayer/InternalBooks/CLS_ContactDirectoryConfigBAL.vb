@@ -121,7 +121,7 @@ Public Class CLS_ContactDirectoryConfigBAL
         ' No book registered under the default code yet, so its structure is built from the
         ' end-user book template and verified.
         If BookId <= 0 Then
-            Dim book As New CLS_Book
+            Dim book As New CLS_Book With {.ConnectionString = Me.ConnectionString}
             Dim endUserBL As New DefaultBooks.EndUser
             Dim bookstruct As CLS_BookStructure = endUserBL.GetEndUserBookStructure("00-00-00-019")
             BookId = book.VerifyBookStruct(bookstruct, False)
