@@ -61,8 +61,8 @@ Namespace Estuder.BusinessLayer
                 ' Only a stored record (Id above 0) is cleared. The empty bytes and the "NONE"
                 ' name are written together so the image reads as unset.
                 If ConfigInfo.Id > 0 Then
-                    Dim EmtpyArray() As Byte = {}
-                    ConfigInfo.Image = EmtpyArray
+                    Dim EmptyArray() As Byte = {}
+                    ConfigInfo.Image = EmptyArray
                     ConfigInfo.ImageName = "NONE"
                     Return m_LocalLayer.Update(ConfigInfo)
                 End If
@@ -197,8 +197,8 @@ Namespace Estuder.BusinessLayer
                 If ConfigInfo Is Nothing Then Exit Try
 
                 If ConfigInfo.Id > 0 Then
-                    Dim EmtpyArray() As Byte = {}
-                    ConfigInfo.LogoFileData = EmtpyArray
+                    Dim EmptyArray() As Byte = {}
+                    ConfigInfo.LogoFileData = EmptyArray
                     ConfigInfo.LogoFileName = "NONE"
                     Return m_LocalLayer.Update(ConfigInfo)
                 End If
@@ -229,13 +229,13 @@ Namespace Estuder.BusinessLayer
                         Return ConfigInfo.LogoFileName
                     End If
 
-                    Dim BackgroundImageBytes() = m_LocalLayer.GetLogoFileData()
-                    If BackgroundImageBytes Is Nothing Then Exit Try
-                    If BackgroundImageBytes.Length <= 0 Then Exit Try
+                    Dim LogoImageBytes() = m_LocalLayer.GetLogoFileData()
+                    If LogoImageBytes Is Nothing Then Exit Try
+                    If LogoImageBytes.Length <= 0 Then Exit Try
 
                     ' Written only when the stored logo has bytes. Otherwise the function falls
                     ' through and returns "NONE".
-                    PROCNASA.BusinessLayer.CLS_FileAccess.WriteFile(InstallationPath, BackgroundImageBytes)
+                    PROCNASA.BusinessLayer.CLS_FileAccess.WriteFile(InstallationPath, LogoImageBytes)
                     Return ConfigInfo.LogoFileName
                 End If
 

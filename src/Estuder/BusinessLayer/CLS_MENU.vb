@@ -123,29 +123,29 @@ Namespace Estuder.BusinessLayer
             Info.SystemId = 1
             Info.ProgramCode = ProgramCode
 
-            Dim optionIfo As New CLS_MenuOptionInfo
-            optionIfo.FileFullPath = String.Empty
+            Dim optionInfo As New CLS_MenuOptionInfo
+            optionInfo.FileFullPath = String.Empty
 
             ' Only the switch trims and upper-cases the type. FindBy above received it as given.
             ' For example, " forms " with OptionId 25 gives "ID=25", while any other type with 25
             ' gives "id_nivmen01=25".
             Select Case OptionType.Trim().ToUpper()
                 Case "FORMS", "VIEWS", "VIEW"
-                    optionIfo.Parameters = String.Format("ID={0}", OptionId)
+                    optionInfo.Parameters = String.Format("ID={0}", OptionId)
                 Case Else
-                    optionIfo.Parameters = String.Format("id_nivmen01={0}", OptionId)
+                    optionInfo.Parameters = String.Format("id_nivmen01={0}", OptionId)
             End Select
 
             ' When several option types match, the first one returned is used.
-            optionIfo.ItemType = lTypes(0).Id
+            optionInfo.ItemType = lTypes(0).Id
             ' The target id is kept as text in LongDescription as well as in Parameters.
-            optionIfo.LongDescription = CStr(OptionId)
-            optionIfo.ShortDescription = Caption
-            optionIfo.ProgramCode = ProgramCode
-            optionIfo.Icon = Icon
-            optionIfo.UrlDocumentation = UrlDocumentation
+            optionInfo.LongDescription = CStr(OptionId)
+            optionInfo.ShortDescription = Caption
+            optionInfo.ProgramCode = ProgramCode
+            optionInfo.Icon = Icon
+            optionInfo.UrlDocumentation = UrlDocumentation
 
-            Return CreateMenuItem(Info, optionIfo)
+            Return CreateMenuItem(Info, optionInfo)
         End Function
 
         ''' <summary>
@@ -176,15 +176,15 @@ Namespace Estuder.BusinessLayer
                             Info.SystemId = 1
                             Info.ProgramCode = ProgramCode
 
-                            Dim optionIfo As New CLS_MenuOptionInfo
-                            optionIfo.FileFullPath = AssemblyPath
-                            optionIfo.Parameters = Parameters
-                            optionIfo.ItemType = lTypes(0).Id
-                            optionIfo.ProgramCode = ProgramCode
-                            optionIfo.Icon = Icon
-                            optionIfo.UrlDocumentation = UrlDocumentacion
+                            Dim optionInfo As New CLS_MenuOptionInfo
+                            optionInfo.FileFullPath = AssemblyPath
+                            optionInfo.Parameters = Parameters
+                            optionInfo.ItemType = lTypes(0).Id
+                            optionInfo.ProgramCode = ProgramCode
+                            optionInfo.Icon = Icon
+                            optionInfo.UrlDocumentation = UrlDocumentacion
 
-                            Return CreateMenuItem(Info, optionIfo)
+                            Return CreateMenuItem(Info, optionInfo)
                         End If
                     End If
                 End If
@@ -377,9 +377,9 @@ Namespace Estuder.BusinessLayer
         ''' <summary>
         ''' Elimina del NIVMEN00 y FILE01 los items que no se encuentran en la lista de identificadores
         ''' </summary>
-        Public Sub RemoveMissingItem(ByVal PogramCode As String, ByVal ListMenu As List(Of Integer))
+        Public Sub RemoveMissingItem(ByVal ProgramCode As String, ByVal ListMenu As List(Of Integer))
             Try
-                Me.ho_NivMen00.RemoveMissingItem(PogramCode, ListMenu)
+                Me.ho_NivMen00.RemoveMissingItem(ProgramCode, ListMenu)
             Catch ex As Exception
                 Throw New Exception(String.Format("CLS_MENU=>RemoveMissingItem. Detalles: {0}", ex.Message))
             End Try

@@ -35,8 +35,8 @@ Namespace Estuder.BusinessLayer
             Return _DAL.Update(ModuleVariablesInfo)
         End Function
 
-        Public Function Delete(ByVal ModuleVarianlesInfo As CLS_ModuleVariablesInfo) As Integer
-            Return _DAL.Delete(ModuleVarianlesInfo)
+        Public Function Delete(ByVal ModuleVariablesInfo As CLS_ModuleVariablesInfo) As Integer
+            Return _DAL.Delete(ModuleVariablesInfo)
         End Function
 
         ''' <summary>

@@ -3,7 +3,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.Estuder.DataLayer
 
 Namespace Estuder.BusinessLayer
     Public Class CLS_OptionType
-        Dim _DAl As CLS_EXEC02
+        Dim _DAL As CLS_EXEC02
         Private _ConnectionString As String
         Public Property ConnectionString() As String
             Get
@@ -11,14 +11,14 @@ Namespace Estuder.BusinessLayer
             End Get
             Set(ByVal value As String)
                 _ConnectionString = value
-                If _DAl IsNot Nothing Then
-                    _DAl.ConnectionString = _ConnectionString
+                If _DAL IsNot Nothing Then
+                    _DAL.ConnectionString = _ConnectionString
                 End If
             End Set
         End Property
 
         Public Sub New()
-            _DAl = New CLS_EXEC02
+            _DAL = New CLS_EXEC02
         End Sub
 
         ''' <summary>
@@ -26,23 +26,22 @@ Namespace Estuder.BusinessLayer
         ''' Nothing until it is set.
         ''' </summary>
         Public Sub New(ByVal ConnectionString As String)
-            _DAl = New CLS_EXEC02(ConnectionString)
+            _DAL = New CLS_EXEC02(ConnectionString)
         End Sub
 
         Public Function GetEntityObject(ByVal Id As Integer) As CLS_OptionTypeInfo
-            Return _DAl.GetEntityObject(Id)
+            Return _DAL.GetEntityObject(Id)
         End Function
 
         Public Function GetEntityObject(ByVal OptionType As String) As CLS_OptionTypeInfo
-            Return _DAl.GetEntityObject(OptionType)
+            Return _DAL.GetEntityObject(OptionType)
         End Function
 
         Public Function GetId(ByVal OptionType As String) As Integer
-            Return _DAl.GetId(OptionType)
+            Return _DAL.GetId(OptionType)
         End Function
 
         Public Function GetOptionTypeTable() As DataTable
-            ' Visual Basic names are case-insensitive, so _DAL here is the same field as _DAl.
             Return _DAL.GetOptionTypeTable
         End Function
 
@@ -53,9 +52,9 @@ Namespace Estuder.BusinessLayer
             Try
                 If ExeConfig IsNot Nothing Then
                     If ExeConfig.Id = 0 Then
-                        Return _DAl.Insert(ExeConfig)
+                        Return _DAL.Insert(ExeConfig)
                     Else
-                        Return _DAl.Update(ExeConfig)
+                        Return _DAL.Update(ExeConfig)
                     End If
                 Else
                     Throw New Exception("El argumento es invalido.")
@@ -69,7 +68,7 @@ Namespace Estuder.BusinessLayer
         End Function
 
         Public Function FindBy(ByVal ExeConfig As CLS_OptionTypeInfo) As System.Collections.Generic.List(Of CLS_OptionTypeInfo)
-            Return _DAl.FindBy(ExeConfig)
+            Return _DAL.FindBy(ExeConfig)
         End Function
     End Class
 End Namespace

@@ -80,15 +80,15 @@ Namespace eBook.BusinessLayer
       ''' </summary>
       Public Function GetRelatedFileName(ByVal BookId As Integer) As String
          Try
-            Dim _fileAttachRepositoru As New CLS_FileAttach
-            _fileAttachRepositoru.ConnectionString = ConnectionString
+            Dim _fileAttachRepository As New CLS_FileAttach
+            _fileAttachRepository.ConnectionString = ConnectionString
             Dim _ParamsFind As New CLS_FileAttachInfo
             Dim _foundCollection As List(Of CLS_FileAttachInfo)
             With _ParamsFind
                .ProgramSec = "PRG_CNFBOOKS"
                .IdSec = BookId
             End With
-            _foundCollection = _fileAttachRepositoru.SimpleHelpFindBy(_ParamsFind)
+            _foundCollection = _fileAttachRepository.SimpleHelpFindBy(_ParamsFind)
             If Not _foundCollection Is Nothing Then
                If _foundCollection.Count > 0 Then
                   Dim _fileName As String = IO.Path.GetFileName(_foundCollection(0).FileName)
@@ -108,27 +108,27 @@ Namespace eBook.BusinessLayer
       ''' </summary>
       Public Function GetBookType(ByVal BookInfo As CLS_BookInfo) As String
          Try
-            Dim _BookTipe As String = "BOOK_NORMAL"
+            Dim _BookType As String = "BOOK_NORMAL"
             With BookInfo
                If BookInfo.IsExcelBook Then
-                  _BookTipe = "BOOK_EXCEL"
+                  _BookType = "BOOK_EXCEL"
                End If
                If .IsInternalBook Then
-                  _BookTipe = "BOOK_INTERNAL"
+                  _BookType = "BOOK_INTERNAL"
                End If
                If .IsWorkSpace Then
-                  _BookTipe = "BOOK_WORKSPACE"
+                  _BookType = "BOOK_WORKSPACE"
                End If
                If .IsVirtualBook Then
-                  _BookTipe = "BOOK_VIRTUAL"
+                  _BookType = "BOOK_VIRTUAL"
                End If
                If .isMonthlyBook Then
-                  _BookTipe = "BOOK_MONTHLY"
+                  _BookType = "BOOK_MONTHLY"
                End If
                If .IsForModule Then
-                  _BookTipe = "BOOK_ESPECIAL"
+                  _BookType = "BOOK_ESPECIAL"
                End If
-               Return _BookTipe
+               Return _BookType
             End With
          Catch ex As Exception
             Console.WriteLine("Error Trying to get BookType (GET_BOOK_TYPE): " & ex.TargetSite.Name & "; Details: " & ex.Message)
