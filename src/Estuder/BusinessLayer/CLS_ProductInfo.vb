@@ -71,7 +71,7 @@ Namespace Estuder.BusinessLayer
                item.EstuderVersion = NewVersion
                Me.Save(item)
             End If
-            Return CInt(item.Id)
+            Return item.Id
          Catch
             Return -1
          End Try

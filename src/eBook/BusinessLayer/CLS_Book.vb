@@ -91,8 +91,7 @@ Namespace eBook.BusinessLayer
             _foundCollection = _fileAttachRepository.SimpleHelpFindBy(_ParamsFind)
             If Not _foundCollection Is Nothing Then
                If _foundCollection.Count > 0 Then
-                  Dim _fileName As String = IO.Path.GetFileName(_foundCollection(0).FileName)
-                  Return _fileName
+                  Return IO.Path.GetFileName(_foundCollection(0).FileName)
                End If
             End If
             Return String.Empty
@@ -420,7 +419,7 @@ Namespace eBook.BusinessLayer
       ''' then supply the book id that the table names use. Helps run last, keyed by name.
       ''' </summary>
       Public Function CreateBook(ByVal BookStruct As CLS_BookStructure) As Integer
-         Dim _result As String
+         Dim _result As Integer
          Dim _chgFlag As Boolean
          Dim _TemplateId As Integer
          Try
@@ -430,14 +429,12 @@ Namespace eBook.BusinessLayer
                   _TemplateId = BookStruct.Template.VerifyTemplateStruct(Me.ConnectionString, _chgFlag)
                   With BookStruct.Book
                      .TemplateId = _TemplateId
-                     ' Save returns an Integer. It is held here as a string and turned back with
-                     ' CInt.
                      _result = Me.Save(BookStruct.Book)
                      'crear las tablas necesarias para el libro
                      Me.CreateNormalBookTables(BookStruct.Book)
                      'creare las ayudas .
                      Me.VerifyDefaultBookHelps(.Name)
-                     Return CInt(_result)
+                     Return _result
                   End With
                End If
             End If

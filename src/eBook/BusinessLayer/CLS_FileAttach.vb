@@ -43,10 +43,9 @@ Namespace eBook.BusinessLayer
         ''' </summary>
         Public Function Save(FileAttachInfo As CLS_FileAttachInfo) As Integer
             Try
-                Dim FileAttach As CLS_FileAttachInfo = FileAttachInfo
-                If FileAttach.Id > 0 Then
+                If FileAttachInfo.Id > 0 Then
                     Dao.Update(FileAttachInfo)
-                    Return FileAttach.Id
+                    Return FileAttachInfo.Id
                 Else
                     Return Dao.Insert(FileAttachInfo)
                 End If
@@ -163,8 +162,7 @@ Namespace eBook.BusinessLayer
         ''' </summary>
         Public Function UpdateTempCrystal(idEf_TemCrystal As Integer, filedata() As Byte) As Integer
             Try
-                Dim filesRa As Integer = Dao.UpdatedbEf_TempCrystal(idEf_TemCrystal, filedata)
-                Return filesRa
+                Return Dao.UpdatedbEf_TempCrystal(idEf_TemCrystal, filedata)
             Catch ex As Exception
                 Console.WriteLine(String.Format("Error al tratar de guardar el FileAttach: {0}", ex.Message))
                 Throw ex

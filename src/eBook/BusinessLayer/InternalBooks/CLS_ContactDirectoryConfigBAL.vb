@@ -78,15 +78,10 @@ Public Class CLS_ContactDirectoryConfigBAL
     Public Function Save(DirectoryConfigurationInfo As CLS_ContactDirectoryConfigInfo) As Integer
         Try
             If Not DirectoryConfigurationInfo Is Nothing AndAlso Me.ConfigurationIsValid(DirectoryConfigurationInfo) Then
-                Dim Outcome As Integer
                 If DirectoryConfigurationInfo.Id = 0 Then
-                    Outcome = Me._bookdataLayer.Insert(DirectoryConfigurationInfo)
-
-                    Return Outcome
+                    Return Me._bookdataLayer.Insert(DirectoryConfigurationInfo)
                 Else
-                    Outcome = Me._bookdataLayer.Update(DirectoryConfigurationInfo)
-
-                    Return Outcome
+                    Return Me._bookdataLayer.Update(DirectoryConfigurationInfo)
                 End If
             End If
         Catch ex As Exception

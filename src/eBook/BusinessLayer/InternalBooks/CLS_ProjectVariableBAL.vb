@@ -94,13 +94,12 @@ Namespace eBook.BusinessLayer.InternalBooks
                         If (CShort(Me.m_DA.Update(ProjectVariableInfo)) > 0) Then
                             Return CShort(ProjectVariableInfo.Id)
                         Else
-                            ' 0 - 1 is -1, the same failure value used in the outer Else.
-                            Return 0 - 1
+                            Return -1
                         End If
 
                     End If
                 Else
-                    Return 0 - 1
+                    Return -1
                 End If
             Catch ex As System.Exception
                 Throw New System.Exception(String.Format("La información no fue guardada...{0}", ex.Message))
@@ -144,7 +143,7 @@ Namespace eBook.BusinessLayer.InternalBooks
                 ProjectVariableInfo.ProgramName = "Mesproc"
                 ProjectVariableInfo.SectionName = Code
                 ProjectVariableInfo.VariableName = "UltAno"
-                ProjectVariableInfo.NumeroValue = CDate(Now.Date).Year
+                ProjectVariableInfo.NumeroValue = Now.Date.Year
 
                 Save(ProjectVariableInfo)
 
