@@ -93,7 +93,7 @@ Public Class CLS_ContactDirectoryConfigBAL
     End Function
 
     Public Function GetDefaultDirectoryConfig() As CLS_ContactDirectoryConfigInfo
-        Return GetDirectoryConfig("iDirectorioSistema")
+        Return GetDirectoryConfig(m_DefaultDirectory)
     End Function
 
     ''' <summary>
@@ -101,9 +101,7 @@ Public Class CLS_ContactDirectoryConfigBAL
     ''' throws when no book Id above zero can be obtained.
     ''' </summary>
     Public Function GetOrInstallDefaultDirectory() As Integer
-        ' This code must stay equal to m_DefaultDirectory, which GetDefaultDirectoryConfig and the
-        ' insert below also use.
-        Dim DefaultDirectory As CLS_ContactDirectoryConfigInfo = _bookdataLayer.GetDirectoryConfig("iDirectorioSistema")
+        Dim DefaultDirectory As CLS_ContactDirectoryConfigInfo = _bookdataLayer.GetDirectoryConfig(m_DefaultDirectory)
         If Not DefaultDirectory Is Nothing Then
             ' A configuration found with Id 0 counts as missing and falls through to installation.
             If DefaultDirectory.Id > 0 Then
@@ -112,7 +110,7 @@ Public Class CLS_ContactDirectoryConfigBAL
         End If
 
         ' Uses this object's connection string, so set ConnectionString before calling.
-        Dim BookId As Integer = New CLS_Conf_Bloq With {.ConnectionString = Me.ConnectionString}.GetBookId("iDirectorioSistema")
+        Dim BookId As Integer = New CLS_Conf_Bloq With {.ConnectionString = Me.ConnectionString}.GetBookId(m_DefaultDirectory)
         ' No book registered under the default code yet, so its structure is built from the
         ' end-user book template and verified.
         If BookId <= 0 Then
@@ -126,7 +124,7 @@ Public Class CLS_ContactDirectoryConfigBAL
         If BookId > 0 Then
             DefaultDirectory = New CLS_ContactDirectoryConfigInfo
             DefaultDirectory.BookId = BookId
-            DefaultDirectory.Code = "iDirectorioSistema"
+            DefaultDirectory.Code = m_DefaultDirectory
             DefaultDirectory.Description = "Especifica los datos principales del directorio que contiene los registros."
             DefaultDirectory.Name = "DirectorioSistema"
             Return Me._bookdataLayer.Insert(DefaultDirectory)
@@ -142,30 +140,27 @@ Public Class CLS_ContactDirectoryConfigBAL
 
 #End Region
 
-    ''' <summary>
-    ''' These four values must match the m_ constants above; they are repeated as literals.
-    ''' </summary>
     Public ReadOnly Property BookName As String Implements IInternalBook.BookName
         Get
-            Return "iDirectoryConfig"
+            Return m_BookName
         End Get
     End Property
 
     Public ReadOnly Property BookDescription As String Implements IInternalBook.BookDescription
         Get
-            Return "Configuracion de Directorios"
+            Return m_BookDescription
         End Get
     End Property
 
     Public ReadOnly Property Version As String Implements IInternalBook.Version
         Get
-            Return "4.2.0.0"
+            Return m_Version
         End Get
     End Property
 
     Public ReadOnly Property FixedHeaderTable As Boolean Implements IInternalBook.FixedHeaderTable
         Get
-            Return True
+            Return m_FixedTableName
         End Get
     End Property
 
