@@ -5,18 +5,15 @@ Public Class CLS_DBF_INTERFACE
         Try
             ' AndAlso short-circuits, so Trim runs only on non-null values; whitespace-only names
             ' or paths count as blank.
-            If ((Not (TableName) Is Nothing) _
-                        AndAlso ((TableName.Trim <> String.Empty) _
-                        AndAlso ((Not (Path) Is Nothing) _
-                        AndAlso (Path.Trim <> String.Empty)))) Then
+            If TableName IsNot Nothing AndAlso TableName.Trim <> String.Empty _
+                        AndAlso Path IsNot Nothing AndAlso Path.Trim <> String.Empty Then
                 Return CLS_DBFQUERY.QueryDBF(TableName, Path)
             End If
             Return Nothing
         Catch ex As Exception
             ' The error is swallowed, so callers get Nothing for both blank input and a failed
             ' read.
-            Console.WriteLine(("getDBFTable => " _
-                            + (ex.TargetSite.Name + (" - " + ex.Message))))
+            Console.WriteLine("getDBFTable => " & ex.TargetSite.Name & " - " & ex.Message)
             Return Nothing
         End Try
     End Function
